@@ -154,7 +154,7 @@ namespace gsmdata
             }
             catch (Exception er)
             {
-                errorMessage = errorMessage + errorMessage + " " + er.Message + Environment.NewLine;
+                this.errorMessage = this.errorMessage + errorMessage + " " + er.Message + Environment.NewLine;
                 return "ERROR:EXEC CMD";
             }
         }

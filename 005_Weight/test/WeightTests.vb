@@ -1,0 +1,87 @@
+Public Class WeightTests
+    <Fact>
+    Public Sub CheraghSendsToTheLight()
+        Dim port = Path.Combine(Directory.GetCurrentDirectory(), "COM97")
+        Dim device = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & device) With {.UseShellExecute = False})
+        Try
+            While Not (File.Exists(port) AndAlso File.Exists(device))
+                Threading.Thread.Sleep(50)
+            End While
+            Using line As New FileStream(device, FileMode.Open, FileAccess.ReadWrite)
+                Dim light As New Cheragh
+                light.OpenPort("97")
+                Assert.True(light.isOpen())
+                light.SendData("G1")
+                Dim received(1) As Byte
+                Dim count = 0
+                While count < 2
+                    count += line.Read(received, count, 2 - count)
+                End While
+                Assert.Equal("G1", Text.Encoding.ASCII.GetString(received))
+                light.closePort()
+                Assert.False(light.isOpen())
+            End Using
+        Finally
+            socat.Kill()
+            socat.WaitForExit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AsanPardakhtOverLanApprovesAWholeAmountAndThrowsOnAnother()
+        Dim pos As New PostBank_KartKhan
+        pos.IpAdress("127.0.0.1")
+        pos.PortNumber("8888")
+        pos.DatePey("2026-12-15")
+        pos.DebitAmount("125000")
+        pos.POSPC_AsanPARDAKHT()
+        Assert.Equal("", pos.retCode)
+        pos.DebitAmount("abc")
+        Assert.ThrowsAny(Of Exception)(Sub() pos.POSPC_AsanPARDAKHT())
+    End Sub
+
+    <Fact>
+    Public Sub BehPardakhtOverTcpApprovesAWholeAmountAndThrowsOnAnother()
+        Dim pos As New PostBank_KartKhan
+        pos.IpAdress("127.0.0.1")
+        pos.DebitAmount("125000")
+        pos.POSPC_BEHPARDAKHT()
+        Assert.Equal("operation_completed_succesfully", pos.retCode2)
+        pos.DebitAmount("abc")
+        Assert.ThrowsAny(Of Exception)(Sub() pos.POSPC_BEHPARDAKHT())
+        Assert.Equal("", pos.retCode2)
+    End Sub
+
+    <Fact>
+    Public Sub SMSErsalWithNoModemSaysTheModemIsNotStarted()
+        Dim sms As New SendSMS
+        sms.setportS("98")
+        sms.OpenPort()
+        sms.fIsOpen()
+        Assert.False(sms.xIsOpen)
+        sms.SMSErsal()
+        Assert.StartsWith("مودم راه اندازي نشده", sms.xPayam2)
+    End Sub
+
+    <Fact>
+    Public Sub PanelsAreReachedThroughTheProxy()
+        Dim server As New SmsPanelStandIn(0)
+        Dim text = "بار شما: ۱۲۰۰۰ کیلوگرم & تمام"
+        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", server.Port)
+        Dim panel As New SendSMSPanel
+        panel.xuser("user")
+        panel.xPass("pass")
+        panel.xShTell("3000")
+        panel.xNumberTell("09123456789")
+        panel.xSharhSMS(text)
+        panel.SendSMSPanelNasrSend()
+        Assert.Equal(2, panel.xPayam)
+        Assert.Equal("{""id"":1,""to"":""09123456789"",""text"":""" & text & """}", panel.xPayam2)
+        panel.SendSMSPanelRdinSend()
+        panel.SendSMSPanelweboneSend()
+        Assert.Equal({"sms.panel-one.example: 09123456789: " & text, "sms.webak.ir: 09123456789: " & text, "webone-sms.ir: 09123456789: " & text}, server.Received)
+        panel.xSharhSMS("")
+        Assert.Throws(Of WebException)(Sub() panel.SendSMSPanelNasrSend())
+    End Sub
+End Class

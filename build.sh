@@ -13,7 +13,12 @@ if [ -n "$missing" ]; then
 fi
 # PostgreSQL for the renewal program: the user and databases that its App.config and its tests
 # name, with the schema loaded.
-pg_lsclusters -h | while read -r version cluster rest; do $sudo pg_ctlcluster "$version" "$cluster" start >/dev/null 2>&1 || true; done
+# A killed server leaves its socket's lock file behind, and the next start refuses it while the
+# dead process lingers: when no server answers, that file is stale.
+if ! pg_isready -q; then
+  $sudo rm -f /var/run/postgresql/.s.PGSQL.*.lock
+  pg_lsclusters -h | while read -r version cluster rest; do $sudo pg_ctlcluster "$version" "$cluster" start; done
+fi
 psql_admin() { $sudo runuser -u postgres -- psql -v ON_ERROR_STOP=1 -qtAc "$1"; }
 [ "$(psql_admin "SELECT 1 FROM pg_roles WHERE rolname = 'tozin'")" = 1 ] || psql_admin "CREATE ROLE tozin LOGIN PASSWORD 'tozin'"
 for database in tozin tozin_test; do

@@ -15,7 +15,6 @@ namespace gsmdata
             Console.WriteLine("status: " + modem.GetSMSStatus(1));
             Console.WriteLine("errorMessage: " + modem.errorMessage);
             modem.ClosePort();
-            Environment.Exit(0);
         }
     }
 }

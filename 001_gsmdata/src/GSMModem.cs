@@ -42,7 +42,7 @@ namespace gsmdata
             pduData.DCS = 0x08;
             pduData.VP = 0xAA;
 
-            RepThread = new Thread(ReadResponse);
+            RepThread = new Thread(ReadResponse) { IsBackground = true };
         }
         public void ClosePort()
         {
@@ -130,9 +130,10 @@ namespace gsmdata
 
         private AutoResetEvent receiveNow;
         private Thread RepThread;
-        private string result;
+        private volatile string result;
         /// <summary>
-        /// This sends one command and then spins until the reader thread sets result. The reader
+        /// This sends one command and then spins until the reader thread sets result, or fails as
+        /// a failed write does once responseTimeout milliseconds have passed. The reader
         /// thread is started on the first call. Results are recognised only by their text, so
         /// replies are matched to commands only by their order.
         /// </summary>
@@ -148,7 +149,10 @@ namespace gsmdata
                 port.Write(command + "\r");
                 if (!RepThread.IsAlive)
                     RepThread.Start();
-                while (result == string.Empty) ;
+                DateTime timeout = DateTime.Now.AddMilliseconds(responseTimeout);
+                while (result == string.Empty)
+                    if (DateTime.Now > timeout)
+                        throw new TimeoutException();
                 Console.WriteLine(result);
                 return result;
             }
@@ -161,17 +165,17 @@ namespace gsmdata
         private static AutoResetEvent readNow = new AutoResetEvent(false);
 
         /// <summary>
-        /// The statuses of all parts with this smsID are combined with bitwise AND, so the least
-        /// advanced part decides the result. For example, parts with status 2 and 3 give 2&amp;3 =
-        /// 2, and parts with 1 and 3 give 1. If no part matches, the result is 0xFF.
+        /// The least advanced of all parts with this smsID decides the result. For example, parts
+        /// with status 2 and 3 give 2, and parts with 1 and 2 give 1. Empty slots (status 0) are
+        /// skipped; if no part matches, the result is 0xFF.
         /// </summary>
         public byte GetSMSStatus(int smsID)
         {
             byte returnVal = 0xFF;
             for (int i = 0; i < 1024; i++)
             {
-                if (smsPacket[i].smsID == smsID)
-                    returnVal = (byte)(returnVal & smsPacket[i].status);
+                if (smsPacket[i].smsID == smsID && smsPacket[i].status != 0)
+                    returnVal = Math.Min(returnVal, smsPacket[i].status);
             }
             return returnVal;
         }
@@ -236,7 +240,8 @@ namespace gsmdata
                     buffer = buffer + t;
                     // Delivery reports are parsed only once 64 characters after "+CDS:" have
                     // arrived, so a report is never read half-received. A report whose character
-                    // at offset 62 is a carriage return is taken as complete.
+                    // at offset 62 is a carriage return is taken as complete; in any other, only
+                    // "+CDS:" is dropped, unread.
                     while (buffer.Contains("+CDS:") && (buffer.Length >= (buffer.IndexOf("+CDS:") + 64)))
                     {
                         int p = buffer.IndexOf("+CDS:");
@@ -256,11 +261,13 @@ namespace gsmdata
                             // stays in the buffer.
                             buffer = buffer.Remove(buffer.IndexOf("+CDS:"), 62);
                         }
+                        else
+                            buffer = buffer.Remove(p, 5);
                     }
                 }
                 else
                 {
-                    result = errorMessage;
+                    result = "ERROR:NO REPLY";
                     buffer = string.Empty;
                 }
 
@@ -346,11 +353,11 @@ namespace gsmdata
                 if ((Message.Length > 0) && (Message.Length < 71))
                 {
                     pduData.UDL = (byte)(Message.Length * 2);
-                    // The fixed fields here are: service centre 00, PDU type 11, MR 00,
-                    // destination, PID 00, DCS 08 (UCS-2), and validity A7, followed by UDL and
-                    // the text.
+                    // The fixed fields here are: service centre 00, PDU type 31 (status report
+                    // requested), MR 00, destination, PID 00, DCS 08 (UCS-2), and validity A7,
+                    // followed by UDL and the text.
                     string pduPacketData =
-                        string.Format("001100{0:X2}0008A7{1:X2}{2}{3}",
+                        string.Format("003100{0:X2}0008A7{1:X2}{2}{3}",
                         pduData.DA,
                         pduData.UDL,
                         stringMessage,
@@ -507,9 +514,9 @@ namespace gsmdata
             {
                 return false;
             }
-            // AT+CNMI=2,1 makes new messages arrive as notifications. The delivery reports handled
-            // in ReadResponse arrive as "+CDS:" lines.
-            x = ExecCommand("AT+CNMI=2,1", 3000, "SET CNMI");
+            // AT+CNMI=2,1,0,1 makes new messages arrive as notifications and routes the delivery
+            // reports handled in ReadResponse, which arrive as "+CDS:" lines.
+            x = ExecCommand("AT+CNMI=2,1,0,1", 3000, "SET CNMI");
             errorMessage = errorMessage + x;
             if (x.Contains("ERROR"))
             {

@@ -42,6 +42,8 @@ public class GSMModemTests : IDisposable
     public void SendsUnicodeInOnePduOrInPartsAndTracksDelivery()
     {
         modem.OpenPort(cable.A);
+        // a report in another layout, with the service centre's address in front
+        device.Send("\r\n+CDS: 26\r\n07918912345678F90601" + new string('0', 50) + "\r\n");
         string shortText = "سلام، بار شما توزین شد";
         string longText = string.Concat(Enumerable.Range(0, 150).Select(i => (char)('آ' + i % 26)));
 
@@ -53,7 +55,7 @@ public class GSMModemTests : IDisposable
 
         Assert.Equal(new[] { Number + ": " + shortText, Number + ": " + longText }, device.Received);
         Assert.Equal(3, modem.GetSMSStatus(2));
-        Assert.Equal(2, modem.GetSMSStatus(1));
+        Assert.Equal(3, modem.GetSMSStatus(1));
 
         modem.Delete();
         Assert.Equal(0xFF, modem.GetSMSStatus(2));
@@ -80,10 +82,16 @@ public class GSMModemTests : IDisposable
     }
 
     [Fact]
-    public void PortThatCannotOpenIsReported()
+    public void PortThatCannotOpenOrModemThatDoesNotAnswerIsReported()
     {
         modem.OpenPort(cable.A + ".missing");
         Assert.False(modem.IsOpen);
         Assert.Contains("port is closed", modem.errorMessage);
+
+        using (var silent = new SerialCable())
+        {
+            Assert.True(System.Threading.Tasks.Task.Run(() => modem.OpenPort(silent.A)).Wait(5000));
+            Assert.Contains("timed out", modem.errorMessage);
+        }
     }
 }

@@ -2,7 +2,8 @@
 // serves one end of a socat pair: answers each AT command line with OK, and ERROR to what it
 // does not know; takes SMS after AT+CMGS in PDU mode (checking each PDU) and in text mode;
 // answers +CMGS with a rising reference and, for a PDU that asks for a status report, sends a
-// delivery report (+CDS) afterwards. It prints each message it received.
+// delivery report (+CDS) afterwards when AT+CNMI routes reports (its fourth value 1). It prints
+// each message it received.
 // Usage: GsmModem PORT
 using System;
 using System.Collections.Generic;
@@ -17,7 +18,7 @@ public sealed class GsmModemStandIn
     public readonly List<string> Received = new List<string>();
     readonly Dictionary<string, string[]> parts = new Dictionary<string, string[]>();
     readonly FileStream line;
-    bool textMode;
+    bool textMode, reports;
     int reference;
 
     public GsmModemStandIn(string port)
@@ -32,7 +33,7 @@ public sealed class GsmModemStandIn
         Thread.Sleep(Timeout.Infinite);
     }
 
-    void Send(string text)
+    public void Send(string text)
     {
         byte[] bytes = Encoding.ASCII.GetBytes(text);
         lock (line)
@@ -71,6 +72,8 @@ public sealed class GsmModemStandIn
                 {
                     if (name == "AT+CMGF")
                         textMode = command == "AT+CMGF=1";
+                    if (name == "AT+CNMI")
+                        reports = command.Split(',').ElementAtOrDefault(3) == "1";
                     Send("\r\nOK\r\n");
                 }
                 else
@@ -97,7 +100,7 @@ public sealed class GsmModemStandIn
         reference = reference % 255 + 1;
         int mr = reference;
         Send("\r\n+CMGS: " + mr + "\r\n\r\nOK\r\n");
-        if (reportAddress == null)
+        if (reportAddress == null || !reports)
             return;
         new Thread(() =>
         {

@@ -1,6 +1,6 @@
 ' The weighing program's part: sets the fields and calls the job that the first argument names.
 '   light N TEXT                            Cheragh on port "COM" + N
-'   pos asan IP PORT AMOUNT DATE | pos beh IP AMOUNT
+'   pos asan IP PORT AMOUNT DATE | pos beh IP PORT AMOUNT
 '   sms N NUMBER TEXT                       SendSMS on port "COM" + N
 '   panel nasr|rdin|webone|sarv USER PASS FROM TO TEXT
 Module Program
@@ -15,13 +15,12 @@ Module Program
             Case "pos"
                 Dim pos As New Weight.PostBank_KartKhan
                 pos.IpAdress(args(2))
+                pos.PortNumber(args(3))
+                pos.DebitAmount(args(4))
                 If args(1) = "asan" Then
-                    pos.PortNumber(args(3))
-                    pos.DebitAmount(args(4))
                     pos.DatePey(args(5))
                     pos.POSPC_AsanPARDAKHT()
                 Else
-                    pos.DebitAmount(args(3))
                     pos.POSPC_BEHPARDAKHT()
                 End If
                 Console.WriteLine("retCode: " & pos.retCode & ", retCode2: " & pos.retCode2)

@@ -41,9 +41,9 @@ Public Class PostBank_KartKhan
         Me.retCode = ""
         Me.retCode2 = ""
         POS_PC.Globals.POSPC_CommunicationType = "TCP/IP"
-        POS_PC.Globals.POSPC_TCPCOMMU_SocketPortNumebr = Me.xIpAdress
+        POS_PC.Globals.POSPC_TCPCOMMU_SocketPortNumebr = Me.xPortNumber
         POS_PC.Globals.POSPC_TCPCOMMU_SocketRecTimeout = 30000
-        PaymentPOS.Payment(Me.xDebitAmount, "1", "1")
-        Me.retCode2 = POS_PC.Transaction.return_codes.operation_completed_succesfully.ToString()
+        Dim iReturnCode As POS_PC.Transaction.return_codes = PaymentPOS.Payment(Me.xDebitAmount, "1", "1")
+        Me.retCode2 = iReturnCode.ToString()
     End Sub
 End Class

@@ -31,6 +31,7 @@ Public Class SendSMS
     End Sub
     Public Sub SMSErsal()
         If GSMS.config() = True Or GSMS.IsOpen = True Then
+            Me.xPayam = 0
             Me.xPayam2 = ""
             If GSMS.SendSMS(Me.xNumberTell, Me.xSharhSMS, Me.ID) = True Then
                 If GSMS.GetSMSStatus(Me.ID) = 2 Then

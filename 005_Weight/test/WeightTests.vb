@@ -42,19 +42,21 @@ Public Class WeightTests
     End Sub
 
     <Fact>
-    Public Sub BehPardakhtOverTcpApprovesAWholeAmountAndThrowsOnAnother()
+    Public Sub BehPardakhtOverTcpApprovesAWholeAmountAndDeclinesAnother()
         Dim pos As New PostBank_KartKhan
         pos.IpAdress("127.0.0.1")
+        pos.PortNumber("10204")
         pos.DebitAmount("125000")
         pos.POSPC_BEHPARDAKHT()
         Assert.Equal("operation_completed_succesfully", pos.retCode2)
+        Assert.Equal("10204", POS_PC.Globals.POSPC_TCPCOMMU_SocketPortNumebr)
         pos.DebitAmount("abc")
-        Assert.ThrowsAny(Of Exception)(Sub() pos.POSPC_BEHPARDAKHT())
-        Assert.Equal("", pos.retCode2)
+        pos.POSPC_BEHPARDAKHT()
+        Assert.Equal("invalid_amount", pos.retCode2)
     End Sub
 
     <Fact>
-    Public Sub SMSErsalWithNoModemSaysTheModemIsNotStarted()
+    Public Sub SMSErsalWithNoModemSaysTheModemIsNotStartedOrThatNothingWasSent()
         Dim sms As New SendSMS
         sms.setportS("98")
         sms.OpenPort()
@@ -62,6 +64,27 @@ Public Class WeightTests
         Assert.False(sms.xIsOpen)
         sms.SMSErsal()
         Assert.StartsWith("مودم راه اندازي نشده", sms.xPayam2)
+
+        Dim port = Path.Combine(Directory.GetCurrentDirectory(), "COM96")
+        Dim device = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & device) With {.UseShellExecute = False})
+        Try
+            While Not (File.Exists(port) AndAlso File.Exists(device))
+                Threading.Thread.Sleep(50)
+            End While
+            Dim silent As New SendSMS
+            silent.setportS("96")
+            silent.NumberTell("09123456789")
+            silent.SharhSMS("salam")
+            silent.OpenPort()
+            silent.xPayam = 2 ' an earlier message's status
+            silent.SMSErsal()
+            Assert.Equal(0, silent.xPayam)
+            Assert.Contains("timed out", silent.xPayam2)
+        Finally
+            socat.Kill()
+            socat.WaitForExit()
+        End Try
     End Sub
 
     <Fact>

@@ -49,11 +49,10 @@ namespace POS_PC
             return return_codes.SUCCESS;
         }
 
-        public void Payment(string amount, string payId, string extra)
+        public return_codes Payment(string amount, string payId, string extra)
         {
             return_codes code = Debits_Goods_And_Service(amount, payId, extra);
-            if (code != return_codes.SUCCESS)
-                throw new InvalidOperationException("POS: " + code);
+            return code == return_codes.SUCCESS ? return_codes.operation_completed_succesfully : code;
         }
     }
 }

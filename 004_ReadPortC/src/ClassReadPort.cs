@@ -108,7 +108,8 @@ namespace ReadPortC
 
         public void closePort()
         {
-            sp.Close();
+            if (sp != null)
+                sp.Close();
         }
 
         public bool isOpen()

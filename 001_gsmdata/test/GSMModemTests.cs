@@ -11,6 +11,13 @@ public class GSMModemTests : IDisposable
     readonly GsmModemStandIn device;
     readonly GSMModem modem = new GSMModem();
 
+    static GSMModemTests()
+    {
+        // GSMModem hears replies through SerialPort.DataReceived, which is raised on the thread
+        // pool; the test host and the waiting test hold pool threads, so room is made for it.
+        ThreadPool.SetMinThreads(8, 8);
+    }
+
     public GSMModemTests()
     {
         device = new GsmModemStandIn(cable.B);

@@ -1,13 +1,19 @@
 Public Class WeightTests
+    ' A socat pair of pseudo-terminals linked as port and device, once both links stand.
+    Private Shared Function StartCable(ByVal port As String, ByVal device As String) As Process
+        Dim socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & device) With {.UseShellExecute = False})
+        While Not (File.Exists(port) AndAlso File.Exists(device))
+            Threading.Thread.Sleep(50)
+        End While
+        Return socat
+    End Function
+
     <Fact>
     Public Sub CheraghSendsToTheLight()
         Dim port = Path.Combine(Directory.GetCurrentDirectory(), "COM97")
         Dim device = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Dim socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & device) With {.UseShellExecute = False})
+        Dim socat = StartCable(port, device)
         Try
-            While Not (File.Exists(port) AndAlso File.Exists(device))
-                Threading.Thread.Sleep(50)
-            End While
             Using line As New FileStream(device, FileMode.Open, FileAccess.ReadWrite)
                 Dim light As New Cheragh
                 light.OpenPort("97")
@@ -67,11 +73,8 @@ Public Class WeightTests
 
         Dim port = Path.Combine(Directory.GetCurrentDirectory(), "COM96")
         Dim device = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Dim socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & device) With {.UseShellExecute = False})
+        Dim socat = StartCable(port, device)
         Try
-            While Not (File.Exists(port) AndAlso File.Exists(device))
-                Threading.Thread.Sleep(50)
-            End While
             Dim silent As New SendSMS
             silent.setportS("96")
             silent.NumberTell("09123456789")

@@ -114,7 +114,7 @@ namespace gsmdata
         public void Delete()
         {
             smsPacketCounter = -1;
-            Array.Clear(smsPacket, 0, 1024);
+            Array.Clear(smsPacket, 0, smsPacket.Length);
         }
         /// <summary>
         /// 0x1A ends text entry and 0x1B cancels it, so both are removed from the body before the
@@ -172,7 +172,7 @@ namespace gsmdata
         public byte GetSMSStatus(int smsID)
         {
             byte returnVal = 0xFF;
-            for (int i = 0; i < 1024; i++)
+            for (int i = 0; i < smsPacket.Length; i++)
             {
                 if (smsPacket[i].smsID == smsID && smsPacket[i].status != 0)
                     returnVal = Math.Min(returnVal, smsPacket[i].status);
@@ -236,8 +236,7 @@ namespace gsmdata
             {
                 if (receiveNow.WaitOne(15000,false))
                 {
-                    string t = port.ReadExisting();
-                    buffer = buffer + t;
+                    buffer = buffer + port.ReadExisting();
                     // Delivery reports are parsed only once 64 characters after "+CDS:" have
                     // arrived, so a report is never read half-received. A report whose character
                     // at offset 62 is a carriage return is taken as complete; in any other, only
@@ -381,11 +380,10 @@ namespace gsmdata
                     {
                         return false;
                     }
-                    string s = responseBuffer;
                     smsPacket[smsPacketCounter].smsID = ID;
                     // The four characters after "+CMGS:" are parsed as the modem's message
                     // reference. That value is later matched against delivery reports.
-                    smsPacket[smsPacketCounter].partID = Convert.ToInt32(s.Substring(s.IndexOf("+CMGS:") + 6, 4));
+                    smsPacket[smsPacketCounter].partID = Convert.ToInt32(responseBuffer.Substring(responseBuffer.IndexOf("+CMGS:") + 6, 4));
                     smsPacket[smsPacketCounter].status = 0x02;
                     receiveNow.Reset();
                 }
@@ -432,9 +430,8 @@ namespace gsmdata
                             {
                                 return false;
                             }
-                            string s = responseBuffer;
                             smsPacket[smsPacketCounter].smsID = ID;
-                            smsPacket[smsPacketCounter].partID = Convert.ToInt32(s.Substring(s.IndexOf("+CMGS:") + 6, 4));
+                            smsPacket[smsPacketCounter].partID = Convert.ToInt32(responseBuffer.Substring(responseBuffer.IndexOf("+CMGS:") + 6, 4));
                             smsPacket[smsPacketCounter].status = 0x02;
                             receiveNow.Reset();
                             smsPacketCounter++;
@@ -475,9 +472,8 @@ namespace gsmdata
                             {
                                 return false;
                             }
-                            string s = responseBuffer;
                             smsPacket[smsPacketCounter].smsID = ID;
-                            smsPacket[smsPacketCounter].partID = Convert.ToInt32(s.Substring(s.IndexOf("+CMGS:") + 6, 4));
+                            smsPacket[smsPacketCounter].partID = Convert.ToInt32(responseBuffer.Substring(responseBuffer.IndexOf("+CMGS:") + 6, 4));
                             smsPacket[smsPacketCounter].status = 0x02;
                             receiveNow.Reset();
 

@@ -34,7 +34,7 @@ namespace ALRAVEL
             if (Pos_PortKind.ToLower() == "tcp/ip")
             {
                 POS_PC.Globals.POSPC_CommunicationType = "tcp/ip";
-                POS_PC.Globals.POSPC_TCPCOMMU_SocketPortNumebr = (10204).ToString();
+                POS_PC.Globals.POSPC_TCPCOMMU_SocketPortNumebr = "10204";
                 POS_PC.Globals.POSPC_TCPCOMMU_SocketRecTimeout = 180000; // 180 seconds
             }
             else

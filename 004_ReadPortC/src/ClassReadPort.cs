@@ -36,7 +36,7 @@ namespace ReadPortC
                 }
           
                 sp = new SerialPort(xSerialPort);
-                sp.BaudRate = int.Parse(xBaudRate.ToString());
+                sp.BaudRate = int.Parse(xBaudRate);
                 // Parity codes are "0" None, "1" Odd and "2" Even; any other value keeps the
                 // SerialPort default, as does any stop bits value other than "1" or "2".
                 if (xParity == "0")
@@ -45,7 +45,7 @@ namespace ReadPortC
                     sp.Parity = Parity.Even;
                 if (xParity == "1")
                     sp.Parity = Parity.Odd;
-                sp.DataBits = int.Parse(xDataBits.ToString());
+                sp.DataBits = int.Parse(xDataBits);
                 if (xStopBits == "1")
                     sp.StopBits = StopBits.One;
                 if (xStopBits == "2")
@@ -76,13 +76,12 @@ namespace ReadPortC
 
                             byte[] temp = new byte[nEdad];
                             sp.Read(temp, 0, nEdad);
-                            string scanData = ByteArrayToHexString(temp);
-                            xBufferRead = scanData;
+                            xBufferRead = ByteArrayToHexString(temp);
                         }
                     }
                     else
                     {
-                        xBufferRead = sp.ReadExisting().ToString();
+                        xBufferRead = sp.ReadExisting();
                     }
                     
                 }

@@ -42,7 +42,7 @@ Public Class SendSMS
                     Me.xPayam2 = ""
                 End If
             End If
-            If IsDBNull(GSMS.errorMessage) = False Then Me.xPayam2 = CStr(GSMS.errorMessage)
+            If IsDBNull(GSMS.errorMessage) = False Then Me.xPayam2 = GSMS.errorMessage
         Else
             Me.xPayam2 = "مودم راه اندازي نشده يا آنتن بسيار ضعيف بوده --مجدد تلاش كنيد"
         End If

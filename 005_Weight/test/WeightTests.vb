@@ -1,20 +1,8 @@
 Public Class WeightTests
-    ' A socat pair of pseudo-terminals linked as port and device, once both links stand.
-    Private Shared Function StartCable(ByVal port As String, ByVal device As String) As Process
-        Dim socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & device) With {.UseShellExecute = False})
-        While Not (File.Exists(port) AndAlso File.Exists(device))
-            Threading.Thread.Sleep(50)
-        End While
-        Return socat
-    End Function
-
     <Fact>
     Public Sub CheraghSendsToTheLight()
-        Dim port = Path.Combine(Directory.GetCurrentDirectory(), "COM97")
-        Dim device = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Dim socat = StartCable(port, device)
-        Try
-            Using line As New FileStream(device, FileMode.Open, FileAccess.ReadWrite)
+        Using cable As New SerialCable(Path.Combine(Directory.GetCurrentDirectory(), "COM97"))
+            Using line As New FileStream(cable.B, FileMode.Open, FileAccess.ReadWrite)
                 Dim light As New Cheragh
                 light.OpenPort("97")
                 Assert.True(light.isOpen())
@@ -28,10 +16,7 @@ Public Class WeightTests
                 light.closePort()
                 Assert.False(light.isOpen())
             End Using
-        Finally
-            socat.Kill()
-            socat.WaitForExit()
-        End Try
+        End Using
     End Sub
 
     <Fact>
@@ -71,10 +56,7 @@ Public Class WeightTests
         sms.SMSErsal()
         Assert.StartsWith("مودم راه اندازي نشده", sms.xPayam2)
 
-        Dim port = Path.Combine(Directory.GetCurrentDirectory(), "COM96")
-        Dim device = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Dim socat = StartCable(port, device)
-        Try
+        Using cable As New SerialCable(Path.Combine(Directory.GetCurrentDirectory(), "COM96"))
             Dim silent As New SendSMS
             silent.setportS("96")
             silent.NumberTell("09123456789")
@@ -84,10 +66,7 @@ Public Class WeightTests
             silent.SMSErsal()
             Assert.Equal(0, silent.xPayam)
             Assert.Contains("timed out", silent.xPayam2)
-        Finally
-            socat.Kill()
-            socat.WaitForExit()
-        End Try
+        End Using
     End Sub
 
     <Fact>
